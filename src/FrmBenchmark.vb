@@ -86,14 +86,14 @@ Public Class FrmBenchmark
                     _verificator.Verify(_features, theFpTemplate, _fpresult)
                     If Not pass Then If _fpresult.Verified Then pass = True
 
-                    counter += 1
                     ' Counter starts at 1 and is raised after each match, so the loop ends once
-                    ' counter reaches total, or at the end of the list if fewer templates are
+                    ' total templates are matched, or at the end of the list if fewer templates are
                     ' loaded.
                     If counter = total Then
                         UpdateStatus(String.Format("{0}/{1} done.", counter, total))
                         Exit For
                     End If
+                    counter += 1
                 Next onebytearray
 
                 watch.Stop()

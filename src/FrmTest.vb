@@ -24,10 +24,11 @@ Public Class FrmTest
 #Region " Functions "
     Protected Sub InitEnroller()
         InitCapturer()
-        ' Created once and reused by every later enrollment.
+        ' Created once and reused by every later enrollment, each starting from no samples.
         If Enroller Is Nothing Then
             Enroller = New DPFP.Processing.Enrollment()
         End If
+        Enroller.Clear()
         UpdateStatus()
         StartCapture()
     End Sub
