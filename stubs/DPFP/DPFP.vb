@@ -212,15 +212,19 @@ Namespace DPFP.Capture
             End SyncLock
         End Sub
 
+        Private Shared Function Latest() As Capture
+            SyncLock Running
+                Return Running.LastOrDefault()
+            End SyncLock
+        End Function
+
         Private Shared Sub Look(ByVal state As Object)
             If Not Monitor.TryEnter(Watch) Then Return
             Try
+                If Latest() Is Nothing Then Return ' No capture runs: the folders need no reading.
                 For Each folder As DirectoryInfo In Readers.Folders()
                     For Each file As FileInfo In folder.GetFiles().Where(Function(f) ImageFiles.Contains(f.Extension.ToLowerInvariant()))
-                        Dim capture As Capture
-                        SyncLock Running
-                            capture = Running.LastOrDefault()
-                        End SyncLock
+                        Dim capture As Capture = Latest()
                         If capture Is Nothing Then Return
                         Dim sample As Sample
                         Try
