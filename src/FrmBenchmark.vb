@@ -40,6 +40,13 @@ Public Class FrmBenchmark
         Application.DoEvents()
     End Sub
 
+    Protected Sub EnableButton()
+        Me.Invoke(New FunctionCall(AddressOf _EnableButton), "Text")
+    End Sub
+    Private Sub _EnableButton(ByVal text)
+        Me.BtnBeginTest.Enabled = True
+    End Sub
+
     Protected Sub Process(ByVal Sample As DPFP.Sample)
         Try
             ' Capture stops before matching so no further sample raises OnComplete while this loop
@@ -58,9 +65,9 @@ Public Class FrmBenchmark
             If IsNothing(_verificator) Then _verificator = New DPFP.Verification.Verification
             If IsNothing(_features) Then _features = New DPFP.FeatureSet
 
-            ' The features are written into the shared _features in place, and the returned value
-            ' is not used here.
-            ExtractFeatures(Sample, DPFP.Processing.DataPurpose.Verification)
+            ' The features are written into the shared _features in place; a scan whose feedback is
+            ' not Good leaves _features Nothing, so nothing is matched.
+            _features = ExtractFeatures(Sample, DPFP.Processing.DataPurpose.Verification)
             If Not IsNothing(_features) Then
                 ' The editor hides its text box, so the text is one of the listed counts (500 by
                 ' default). A parse failure falls to the Catch below.
@@ -97,18 +104,19 @@ Public Class FrmBenchmark
                 Next onebytearray
 
                 watch.Stop()
-                ' Elapsed time is shown as minutes:seconds.milliseconds without padding, so 65.042
-                ' seconds prints as "1:5.42".
-                Dim str As String = String.Format("It took {0}:{1}.{2} seconds to process {3} fingerprints.", watch.Elapsed.Minutes, watch.Elapsed.Seconds, watch.Elapsed.Milliseconds, Me.ComboBoxEdit1.Text, "123")
+                ' Elapsed time is shown as minutes:seconds.milliseconds, the milliseconds padded to
+                ' three digits, so 65.042 seconds prints as "1:5.042". The count is that of the
+                ' templates matched, fewer than the chosen count when fewer are loaded.
+                Dim str As String = String.Format("It took {0}:{1}.{2:000} seconds to process {3} fingerprints.", watch.Elapsed.Minutes, watch.Elapsed.Seconds, watch.Elapsed.Milliseconds, Math.Min(total, _fpByteList.Count), "123")
                 DevExpress.XtraEditors.XtraMessageBox.Show(str)
             End If
 
         Catch ex As Exception
             DevExpress.XtraEditors.XtraMessageBox.Show("Error in processing fingerprints.", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
-            ' The button stays disabled after a run, whether it succeeded or failed, and nothing
-            ' here enables it again.
-            DisableButton()
+            ' The button is enabled again after a run, whether it succeeded or failed, so another
+            ' run can start.
+            EnableButton()
         End Try
     End Sub
 
@@ -152,7 +160,11 @@ Public Class FrmBenchmark
     Private Sub _DrawPicture(ByVal bmp)
         Dim bmp2 As Bitmap
         bmp2 = bmp
+        ' The scan and the picture it replaces are disposed once the scaled copy is shown.
+        Dim old As Image = PictureBox1.Image
         PictureBox1.Image = New Bitmap(bmp2, PictureBox1.Size)
+        If Not IsNothing(old) Then old.Dispose()
+        bmp2.Dispose()
     End Sub
 
     Protected Function ConvertSampleToBitmap(ByVal Sample As DPFP.Sample) As Bitmap
@@ -252,6 +264,11 @@ Public Class FrmBenchmark
         End If
         ' The capturer is kept across clicks, and the handler is set again each time.
         If Not IsNothing(Capturer) Then Capturer.EventHandler = Me
+    End Sub
+
+    Private Sub FrmBenchmark_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        ' Capture stops with the window, so no later touch reaches the closed form.
+        If Not IsNothing(Capturer) Then StopCapture()
     End Sub
 
     Protected Sub StartCapture()

@@ -125,6 +125,14 @@ Public Class FrmTest
         Me.BtnVerify.Enabled = DirectCast(value, Boolean)
     End Sub
 
+    Protected Sub SetBackColor(ByVal value As Object)
+        Me.Invoke(New FunctionCall(AddressOf _SetBackColor), value)
+    End Sub
+
+    Private Sub _SetBackColor(ByVal value)
+        Me.BackColor = DirectCast(value, Color)
+    End Sub
+
     Protected Sub DrawPicture(ByVal bmp As Object)
         Me.Invoke(New FunctionCall(AddressOf _DrawPicture), bmp)
     End Sub
@@ -133,11 +141,17 @@ Public Class FrmTest
         Dim tmp As Bitmap = CType(bmp, Bitmap)
         ' Enrollment scans go to the left picture and verification scans to the right one. Both
         ' are scaled to PictureEdit1's size, which matches PictureEdit2 (100 x 119).
+        ' The scan and the picture it replaces are disposed once the scaled copy is shown.
+        Dim old As Image
         If Me._isVerify = False Then
+            old = Me.PictureEdit1.Image
             Me.PictureEdit1.Image = New Bitmap(tmp, PictureEdit1.Size)
         Else
+            old = Me.PictureEdit2.Image
             Me.PictureEdit2.Image = New Bitmap(tmp, Me.PictureEdit1.Size)
         End If
+        If Not old Is Nothing Then old.Dispose()
+        tmp.Dispose()
 
 
     End Sub
@@ -226,6 +240,11 @@ Public Class FrmTest
         _bgColor = Me.BackColor
     End Sub
 
+    Private Sub FrmTest_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        ' Capture stops with the window, so no later touch reaches the closed form.
+        If Not Capturer Is Nothing Then StopCapture()
+    End Sub
+
 #End Region
 
 #Region " Implementation of DPFP.Capture.EventHandler "
@@ -284,16 +303,17 @@ Public Class FrmTest
 
                     Verificator.Verify(features, Template, result)
                     If result.Verified Then
-                        Me.BackColor = Color.Green
+                        SetBackColor(Color.Green)
                         Me.UpdateStatusVerified()
                     Else
-                        Me.BackColor = Color.Red
+                        SetBackColor(Color.Red)
                         Me.UpdateStatusNotVerified()
                     End If
 
-                    ' One touch per verification. After it, the button stays disabled until the
-                    ' next enrollment reaches Ready.
+                    ' One touch per verification: capture stops, and the button stays disabled until
+                    ' the next enrollment reaches Ready.
                     VerifyButtonStatus(False)
+                    StopCapture()
                 End If
             End If
         Catch ex As Exception
@@ -318,7 +338,7 @@ Public Class FrmTest
     End Sub
 
     Public Sub OnSampleQuality(ByVal Capture As Object, ByVal ReaderSerialNumber As String, ByVal CaptureFeedback As DPFP.Capture.CaptureFeedback) Implements DPFP.Capture.EventHandler.OnSampleQuality
-        System.Diagnostics.Debugger.Break()
+        If System.Diagnostics.Debugger.IsAttached Then System.Diagnostics.Debugger.Break()
     End Sub
 #End Region
 End Class

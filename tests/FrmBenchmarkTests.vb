@@ -48,10 +48,32 @@ Public Class FrmBenchmarkTests
                 Assert.Equal("Touch the fingerprint reader!", frm.LblPressButton.Text)
                 ui.Touch(Ui.Scan(2, 1))
                 ui.WaitFor(Function() ui.Dialogs.Count > 0)
-                Assert.Matches("^It took \d+:\d+\.\d+ seconds to process 500 fingerprints\.$", ui.Dialogs.Single())
+                Assert.Matches("^It took \d+:\d+\.\d{3} seconds to process 2 fingerprints\.$", ui.Dialogs.Single())
                 Assert.NotNull(frm.PictureBox1.Image)
-                Assert.False(frm.BtnBeginTest.Enabled)
+                Assert.True(frm.BtnBeginTest.Enabled)
             End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ClosedWindowsTakeNoTouch()
+        Using ui As New Ui()
+            SaveTemplates(ui, 1)
+            Using test As New FrmTest(), benchmark As New FrmBenchmark()
+                test.Show()
+                test.BtnEnroll.PerformClick()
+                test.Close()
+                benchmark.Show()
+                ui.WaitFor(Function() benchmark.LblFPCount.Text <> "LabelControl1")
+                benchmark.BtnBeginTest.PerformClick()
+                benchmark.Close()
+            End Using
+            Dim scan As String = Path.Combine(ui.Readers, "R1", "scan.png")
+            Ui.Scan(1).Save(scan)
+            Dim watch As Stopwatch = Stopwatch.StartNew()
+            ui.WaitFor(Function() watch.ElapsedMilliseconds > 500)
+            Assert.True(File.Exists(scan))
+            Assert.Empty(ui.Dialogs)
         End Using
     End Sub
 

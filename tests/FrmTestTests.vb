@@ -45,6 +45,7 @@ Public Class FrmTestTests
             ui.Touch(Ui.Scan(0))
             Assert.NotNull(frm.PictureEdit1.Image)
             Assert.Equal("Fingerprint samples needed: 4", frm.LabelControl1.Text)
+            frm.Close() ' Stops its capture, which no later test's touch may reach.
         End Using
     End Sub
 
@@ -61,6 +62,7 @@ Public Class FrmTestTests
             Assert.Equal({CType(Nothing, DPFP.Template)}, templates)
             ui.Touch(Ui.Scan(1))
             Assert.Equal("Fingerprint samples needed: 3", frm.LabelControl1.Text)
+            frm.Close() ' Stops its capture, which no later test's touch may reach.
         End Using
     End Sub
 
