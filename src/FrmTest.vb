@@ -235,7 +235,7 @@ Public Class FrmTest
 
 #End Region
 
-    Private Sub FrmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FrmTest_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Saved once so later enrollments can undo the verification colour.
         _bgColor = Me.BackColor
     End Sub
@@ -264,16 +264,16 @@ Public Class FrmTest
                         ' Called after AddFeatures so the label shows how many samples are still
                         ' missing.
                         UpdateStatus()
-                        Dim _byte As Byte()
+                        Dim bytes As Byte()
                         Select Case Enroller.TemplateStatus
                             Case DPFP.Processing.Enrollment.Status.Ready
                                 RaiseEvent OnTemplate(Enroller.Template)
                                 ' Template gets its own deserialized copy of the finished
                                 ' template. Verification below reads only this copy, never
                                 ' Enroller.Template.
-                                _byte = Enroller.Template.Serialize(_byte)
+                                bytes = Enroller.Template.Serialize(bytes)
                                 Template = New DPFP.Template
-                                Template.DeSerialize(_byte)
+                                Template.DeSerialize(bytes)
                                 ' This is the only place the Verify button is enabled, so Template
                                 ' is always set before BtnVerify_Click can run.
                                 EnableVerify(True)
