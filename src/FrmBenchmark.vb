@@ -107,7 +107,7 @@ Public Class FrmBenchmark
                 ' Elapsed time is shown as minutes:seconds.milliseconds, the milliseconds padded to
                 ' three digits, so 65.042 seconds prints as "1:5.042". The count is that of the
                 ' templates matched, fewer than the chosen count when fewer are loaded.
-                Dim str As String = String.Format("It took {0}:{1}.{2:000} seconds to process {3} fingerprints.", watch.Elapsed.Minutes, watch.Elapsed.Seconds, watch.Elapsed.Milliseconds, Math.Min(total, _fpByteList.Count), "123")
+                Dim str As String = String.Format("It took {0}:{1}.{2:000} seconds to process {3} fingerprints.", watch.Elapsed.Minutes, watch.Elapsed.Seconds, watch.Elapsed.Milliseconds, Math.Min(total, _fpByteList.Count))
                 DevExpress.XtraEditors.XtraMessageBox.Show(str)
             End If
 

@@ -54,16 +54,16 @@ Public Class FrmTest
     End Sub
 
     Protected Sub UpdateStatusEnroll()
-        SetStatus(String.Format("Touch Reader with same finger!"))
+        SetStatus("Touch Reader with same finger!")
     End Sub
 
     Protected Sub UpdateStatusVerified()
-        SetStatus(String.Format("The fingerprint was VERIFIED."))
+        SetStatus("The fingerprint was VERIFIED.")
     End Sub
 
 
     Protected Sub UpdateStatusNotVerified()
-        SetStatus(String.Format("The fingerprint wan NOT VERIFIED."))
+        SetStatus("The fingerprint wan NOT VERIFIED.")
     End Sub
 
     ''' <summary>
@@ -278,7 +278,7 @@ Public Class FrmTest
                                 ' is always set before BtnVerify_Click can run.
                                 EnableVerify(True)
                                 StopCapture()
-                                SetStatus(String.Format("Click on the verify button to test!"))
+                                SetStatus("Click on the verify button to test!")
 
                             Case DPFP.Processing.Enrollment.Status.Failed
                                 ' A failed enrollment throws away every collected sample and
