@@ -82,8 +82,7 @@ Public Class FrmTest
     End Sub
 
     Private Sub _verifyButtonStatus(ByVal status)
-        ' The value comes in boxed, and ToString gives "True" or "False" for Parse.
-        Me.BtnVerify.Enabled = Boolean.Parse(status.ToString)
+        Me.BtnVerify.Enabled = DirectCast(status, Boolean)
     End Sub
 
 
